@@ -223,8 +223,8 @@ Public Class DataImportUtility
 
                 For IntCol As Integer = 0 To DSMain.Tables(i).Columns.Count - 1
 
-                    If DSMain.Tables(i).Columns(IntCol).ColumnName() <> DSMain.Tables(i).Columns(IntCol).ColumnName() Then
-                        MsgBox("Excel column order and column name should be same as given structure!" + vbNewLine + "Column Mismatched Near:" + DSMain.Tables(i).Columns(IntCol).ColumnName() + " and " + DSMain.Tables(i).Columns(IntCol).ColumnName())
+                    If DSMain.Tables(i).Columns(IntCol).ColumnName() <> DSExcel.Tables(i).Columns(IntCol).ColumnName() Then
+                        MsgBox("Excel column order and column name should be same as given structure!" + vbNewLine + "Column Mismatched Near:" + DSMain.Tables(i).Columns(IntCol).ColumnName() + " and " + DSExcel.Tables(i).Columns(IntCol).ColumnName())
                         Exit Sub
                     End If
 
@@ -490,7 +490,7 @@ Public Class DataImportUtility
                                 .Worksheets.Item(COnstr).SetDefaultColumnStyle(col + 1, ObjStyle_S)
                                 ' When the first row holds DBNull in a column, that column gets
                                 ' only its header.
-                                If Not IsDBNull(DSMain.Tables(Table)(0).Item(col)) Then
+                                If Not IsDBNull(DSMain.Tables(Table).Rows(0).Item(col)) Then
 
                                     For i As Integer = 0 To DSMain.Tables(Table).Rows.Count - 1
                                         Dim Row As Int32 = i + 2
@@ -587,9 +587,9 @@ Public Class DataImportUtility
                             For col As Integer = 0 To DSMain.Tables(i).Columns.Count() - 1
 
                                 .Cells(1, col + 1).value = DSMain.Tables(i).Columns(col).ColumnName()
-                                If Not IsDBNull(DSMain.Tables(i)(0).Item(col)) Then
-                                    For Row As Integer = 2 To DSMain.Tables(i).Rows.Count - 1
-                                        .Cells(Row, col + 1).value = IIf(IsDBNull(DSMain.Tables(i).Rows(Row).Item(col)), "", DSMain.Tables(i).Rows(Row).Item(col))
+                                If Not IsDBNull(DSMain.Tables(i).Rows(0).Item(col)) Then
+                                    For Row As Integer = 2 To DSMain.Tables(i).Rows.Count + 1
+                                        .Cells(Row, col + 1).value = IIf(IsDBNull(DSMain.Tables(i).Rows(Row - 2).Item(col)), "", DSMain.Tables(i).Rows(Row - 2).Item(col))
 
                                     Next
                                 End If
