@@ -114,7 +114,11 @@ Public Class DataImportUtility
                     ObjIWorkBook_S = ObjExcelEngine_S.Excel.Workbooks.Open(TextBox_Path.Text)
                 Else
 
-
+                    ' The Excel of an earlier Browse is quit before a new one starts.
+                    If Not IsNothing(ObjExcel) Then
+                        ObjExcel.DisplayAlerts = False
+                        ObjExcel.Quit()
+                    End If
                     ObjExcel = New Microsoft.Office.Interop.Excel.Application
                     ' Kept open for Import, which saves each sheet from this workbook as CSV.
                     ObjWorkBook = ObjExcel.Workbooks.Open(FilePath)
@@ -230,7 +234,7 @@ Public Class DataImportUtility
 
                 Next
 
-                If DSMain.Tables(0).Rows.Count <= 0 Then MsgBox("Excel sheet is empty!") : Exit Sub
+                If DSExcel.Tables(i).Rows.Count <= 0 Then MsgBox("Excel sheet is empty!") : Exit Sub
                 ' The names follow TableName + "__" + FileTime. FTPUpload and FTPDelete rebuild
                 ' them in the same form.
                 StrFilePath = ERPSharedPath + "\" + DSMain.Tables(i).TableName + "__" + FileTime
@@ -381,14 +385,7 @@ Public Class DataImportUtility
 
                                                          Return CreateStructure(PFormName)
 
-                                                     End Function, "")
-
-            Dim tsk2 As Task(Of Boolean)
-            tsk2 = Task.Factory.StartNew(Of Boolean)(Function(state)
-
-                                                         Return CreateStructure(PFormName)
-
-                                                     End Function, "")
+                                                     End Function, "", Threading.CancellationToken.None, TaskCreationOptions.None, TaskScheduler.FromCurrentSynchronizationContext())
 
             Return True
 
@@ -511,7 +508,7 @@ Public Class DataImportUtility
                                 ' A2:A10000.
                                 Dim FormulaRange = .Worksheets.Item(COnstr).Range.Item(2, 1, IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000), 1)
                                 FormulaRange.DataValidation.AllowType = Syncfusion.XlsIO.ExcelDataType.User
-                                FormulaRange.DataValidation.FirstFormula = "=" + DSMain.Tables(0).TableName + "!$A$2:$A$" & IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000)
+                                FormulaRange.DataValidation.FirstFormula = "=" + DSMain.Tables(0).TableName + "!$A$2:$A$" & IIf(DSMain.Tables(0).Rows.Count > 1, DSMain.Tables(0).Rows.Count, 10000)
                             End If
 
                             For Each Pre As DataTable In DSPre.Tables
@@ -563,9 +560,9 @@ Public Class DataImportUtility
 
                     ObjExcel = CreateObject("Excel.Application")
                     With ObjExcel
+                        .SheetsInNewWorkbook = Count + 1
                         .Workbooks.Add()
                         Dim ii As Integer
-                        .SheetsInNewWorkbook = Count + 1
                         For ii = 0 To Count
                             If ii = Count Then
 
@@ -628,7 +625,7 @@ Public Class DataImportUtility
                                     Dim rangeSheet = .Range(.Cells(2, Datacolumn), .Cells(IIf(DSMain.Tables(i).Rows.Count > 1, DSMain.Tables(i).Rows.Count, 10000), Datacolumn))
                                     Dim formulaStr As String
                                     If (IntCol - 26) >= 183 Then 'if prepad is crossed alphabet
-                                        formulaStr = "=PreData!$H" + (Chr(65 + (IntCol - 183) - 26)) + "$1:   $H" + (Chr(65 + (IntCol - 183) - 26)) + "$" & IIf(Pre.Rows.Count < 1, 1, Pre.Rows.Count)
+                                        formulaStr = "=PreData!$H" + (Chr(65 + (IntCol - 183) - 26)) + "$1:$H" + (Chr(65 + (IntCol - 183) - 26)) + "$" & IIf(Pre.Rows.Count < 1, 1, Pre.Rows.Count)
 
                                     Else
                                         formulaStr = "=PreData!$G" + (Chr(65 + (IntCol - 183))) + "$1:$G" + (Chr(65 + (IntCol - 183))) + "$" & IIf(Pre.Rows.Count < 1, 1, Pre.Rows.Count)

@@ -122,13 +122,14 @@ Public Class WindowTests
     End Sub
 
     <Theory>
-    <InlineData("Other", "ItemCode,Qty,Rate|ITM001,5,120", "Couldn't load !")>
-    <InlineData("ItemOpeningStock", "ItemCode,Qty|ITM001,5", "Excel column count should be same as given structure!")>
-    <InlineData("ItemOpeningStock", "ItemCode,Rate,Qty|ITM001,120,5", "Column Mismatched Near:Qty and Rate")>
-    <InlineData("ItemOpeningStock", "ItemCode,Qty,Rate", "Excel main sheet is empty.")>
-    Sub Import_refuses_a_workbook_unlike_the_structure(ByVal Sheet As String, ByVal Lines As String, ByVal Message As String)
-        Dim Path = Workbook(Sheet, Lines.Split("|"c))
-        Window.FormName = "ItemOpeningStock"
+    <InlineData("ItemOpeningStock", "Other", "ItemCode,Qty,Rate|ITM001,5,120", "Couldn't load !")>
+    <InlineData("ItemOpeningStock", "ItemOpeningStock", "ItemCode,Qty|ITM001,5", "Excel column count should be same as given structure!")>
+    <InlineData("ItemOpeningStock", "ItemOpeningStock", "ItemCode,Rate,Qty|ITM001,120,5", "Column Mismatched Near:Qty and Rate")>
+    <InlineData("ItemOpeningStock", "ItemOpeningStock", "ItemCode,Qty,Rate", "Excel main sheet is empty.")>
+    <InlineData("ItemOpeningStockBatch", "ItemOpeningStockBatch", "ItemCode,Qty,Rate|ITM001,5,120", "Excel sheet is empty!")>
+    Sub Import_refuses_a_workbook_unlike_the_structure(ByVal FormName As String, ByVal Sheet As String, ByVal Lines As String, ByVal Message As String)
+        Dim Path = Workbook(Sheet, Lines.Split("|"c), "Batch", {"ItemCode,BatchNo,Qty"})
+        Window.FormName = FormName
         Using Answers As New Dialogs(Dialogs.Reply(DialogResult.Cancel), Dialogs.Pick(Path))
             Window.Button_Browse.PerformClick()
             Window.Button_Import.PerformClick()
@@ -215,5 +216,19 @@ Public Class WindowTests
         End Using
         Assert.Equal({"Completed. Export the log for more details!"}, Import("ItemOpeningStockBatch", Template + ".xls", DialogResult.OK).Messages)
         Assert.Equal(3L, Scalar("SELECT count(*) FROM openingstockbatch WHERE entrydate = @entrydate"))
+    End Sub
+
+    <Fact>
+    Sub CreateStructureAsyn_writes_one_template_from_the_window_thread()
+        Dim Template = IO.Path.Combine(Folder, "Template")
+        Using Answers As New Dialogs(Sub(Dialog As AddressAttribute) Dialog.Button_OK.PerformClick(), Dialogs.Reply(DialogResult.Yes), Dialogs.Pick(Template), Dialogs.Reply(DialogResult.OK))
+            Assert.True(Window.CreateStructureAsyn("CountryMaster"))
+            Dim Until = Now.AddSeconds(10)
+            Do Until Now > Until OrElse (Answers.Messages.Count = 2 AndAlso Application.OpenForms.Count = 1)
+                Application.DoEvents()
+            Loop
+            Assert.Equal({"Do you want to create new file?", "Structure file created sucessfully!" + vbNewLine + "Path : " + Template + vbNewLine + "Sheet : CountryMaster"}, Answers.Messages)
+        End Using
+        Assert.True(IO.File.Exists(Template + ".xls"))
     End Sub
 End Class
