@@ -28,7 +28,7 @@ Public Class DataImportUtility
     ''' True selects the Syncfusion XlsIO path and False the Excel Interop path. Set once in New,
     ''' and every later method branches on it.
     ''' </summary>
-    Dim NoExel As Boolean = False 'its not excel file so we directly process next 
+    Dim NoExcel As Boolean = False 'its not excel file so we directly process next 
     Dim ObjExcelEngine_S As Syncfusion.XlsIO.ExcelEngine
     Dim ObjIWorkBook_S As Syncfusion.XlsIO.IWorkbook
     Dim ObjWorkSheet_S As Syncfusion.XlsIO.IWorksheet
@@ -103,7 +103,7 @@ Public Class DataImportUtility
                 DSMain = ObjB.FieldCreate(FormName, "Export", BranchID, UserID, "1")
                 TotalDT = DSMain.Tables.Count
 
-                If NoExel Then 'its not excel file so we directly process next 
+                If NoExcel Then 'its not excel file so we directly process next 
 
                     ObjExcelEngine_S = New Syncfusion.XlsIO.ExcelEngine
                     With ObjExcelEngine_S.Excel
@@ -126,7 +126,7 @@ Public Class DataImportUtility
                 End If
 
                 For i As Integer = 0 To TotalDT - 1 ' i = 0 Excel sheet, i = 1 Pre Master List
-                    If NoExel Then 'its not excel file so we directly process next 
+                    If NoExcel Then 'its not excel file so we directly process next 
                         ObjWorkSheet_S = ObjIWorkBook_S.Worksheets.Item(DSMain.Tables(i).TableName)
                         ' LastRow is read while formatting still counts toward the used range.
                         ' Reading it after the switch gives the last row with values. Example:
@@ -195,7 +195,7 @@ Public Class DataImportUtility
             If DSExcel.Tables(0).Rows.Count <= 0 Then MsgBox("Excel main sheet is empty.") : Exit Sub
 
             For i As Integer = 0 To TotalDT - 1 ' i = 0 Excel sheet, i = 1 Pre Master List
-                If NoExel Then 'its not excel file so we directly process next 
+                If NoExcel Then 'its not excel file so we directly process next 
                     ObjWorkSheet_S = ObjIWorkBook_S.Worksheets.Item(DSMain.Tables(i).TableName)
                     ' Cell line breaks would split a CSV record; the catch below turns such
                     ' provider errors into a message. CRLF becomes two spaces. The checkbox has
@@ -239,7 +239,7 @@ Public Class DataImportUtility
                 ' them in the same form.
                 StrFilePath = ERPSharedPath + "\" + DSMain.Tables(i).TableName + "__" + FileTime
                 AllFileName.Add(DSMain.Tables(i).TableName + "__" + FileTime)
-                If NoExel Then
+                If NoExcel Then
                     ' Written as UTF-8 with comma separators.
                     ObjWorkSheet_S.SaveAs(StrFilePath, ",", Encoding.UTF8)
                 Else
@@ -458,7 +458,7 @@ Public Class DataImportUtility
             Dim IntCol As Integer = 183
 
             If Not FilePath = "" And FlagShow Then
-                If NoExel Then
+                If NoExcel Then
                     ObjExcelEngine_S = New Syncfusion.XlsIO.ExcelEngine()
                     ' Count + 1 sheets, where index Count becomes PreData.
                     ObjIWorkBook_S = ObjExcelEngine_S.Excel.Workbooks.Create(Count + 1)
@@ -734,17 +734,17 @@ Public Class DataImportUtility
             ' Excel is not registered.
             If System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory + "NoExcel.ini") Then
 
-                NoExel = True
+                NoExcel = True
             ElseIf System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory + "YesExcel.ini") Then
-                NoExel = False
+                NoExcel = False
             Else
                 Dim oType As Type = Type.GetTypeFromProgID("Excel.Application")
 
                 If oType Is Nothing Then
-                    NoExel = True
+                    NoExcel = True
                 End If
             End If
-            ObjB.WriteLog(Nothing, "Excel Setting(NoExcel):" + NoExel.ToString)
+            ObjB.WriteLog(Nothing, "Excel Setting(NoExcel):" + NoExcel.ToString)
         Catch ex As Exception
             ObjB.WriteLog(ex, "")
             Throw ex
