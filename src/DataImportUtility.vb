@@ -469,29 +469,29 @@ Public Class DataImportUtility
                     For Table As Integer = 0 To Count - 1
                         Dim MainLastRow As Integer, PreLastRow As Integer = 0
 
-                        Dim COnstr As String = ""
+                        Dim SheetName As String = ""
                         IntCol = 183
-                        COnstr = DSMain.Tables(Table).TableName()
+                        SheetName = DSMain.Tables(Table).TableName()
                         If Table = 0 Then
                             ObjIWorkBook_S.Worksheets.Item(Count).Name() = "PreData"
                         End If
 
-                        ObjIWorkBook_S.Worksheets.Item(Table).Name() = COnstr
+                        ObjIWorkBook_S.Worksheets.Item(Table).Name() = SheetName
                         ObjIWorkBook_S.Worksheets.Item(Table).Activate()
-                        ObjWorkSheet_S = ObjIWorkBook_S.Worksheets.Item(COnstr)
+                        ObjWorkSheet_S = ObjIWorkBook_S.Worksheets.Item(SheetName)
 
                         With ObjIWorkBook_S
                             For col As Integer = 0 To DSMain.Tables(Table).Columns.Count - 1
-                                .Worksheets.Item(COnstr).Range.Item(1, col + 1).Value = DSMain.Tables(Table).Columns(col).ColumnName()
+                                .Worksheets.Item(SheetName).Range.Item(1, col + 1).Value = DSMain.Tables(Table).Columns(col).ColumnName()
 
-                                .Worksheets.Item(COnstr).SetDefaultColumnStyle(col + 1, ObjStyle_S)
+                                .Worksheets.Item(SheetName).SetDefaultColumnStyle(col + 1, ObjStyle_S)
                                 ' When the first row holds DBNull in a column, that column gets
                                 ' only its header.
                                 If Not IsDBNull(DSMain.Tables(Table).Rows(0).Item(col)) Then
 
                                     For i As Integer = 0 To DSMain.Tables(Table).Rows.Count - 1
                                         Dim Row As Int32 = i + 2
-                                        .Worksheets.Item(COnstr).Range.Item(Row, col + 1).Value = IIf(IsDBNull(DSMain.Tables(Table).Rows(i).Item(col)), "", DSMain.Tables(Table).Rows(i).Item(col))
+                                        .Worksheets.Item(SheetName).Range.Item(Row, col + 1).Value = IIf(IsDBNull(DSMain.Tables(Table).Rows(i).Item(col)), "", DSMain.Tables(Table).Rows(i).Item(col))
 
 
                                     Next
@@ -506,7 +506,7 @@ Public Class DataImportUtility
                                 ' sheet's column A values. When the table has at most one row, the
                                 ' range runs to row 10000. Example: a one-row table gives
                                 ' A2:A10000.
-                                Dim FormulaRange = .Worksheets.Item(COnstr).Range.Item(2, 1, IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000), 1)
+                                Dim FormulaRange = .Worksheets.Item(SheetName).Range.Item(2, 1, IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000), 1)
                                 FormulaRange.DataValidation.AllowType = Syncfusion.XlsIO.ExcelDataType.User
                                 FormulaRange.DataValidation.FirstFormula = "=" + DSMain.Tables(0).TableName + "!$A$2:$A$" & IIf(DSMain.Tables(0).Rows.Count > 1, DSMain.Tables(0).Rows.Count, 10000)
                             End If
@@ -534,7 +534,7 @@ Public Class DataImportUtility
 
                                 If Datacolumn > 0 Then
 
-                                    Dim RangeSheet = .Worksheets.Item(COnstr).Range.Item(2, Datacolumn, IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000), Datacolumn)
+                                    Dim RangeSheet = .Worksheets.Item(SheetName).Range.Item(2, Datacolumn, IIf(DSMain.Tables(Table).Rows.Count > 1, DSMain.Tables(Table).Rows.Count, 10000), Datacolumn)
                                     RangeSheet.DataValidation.AllowType = Syncfusion.XlsIO.ExcelDataType.User
                                     If (IntCol - 26) >= 183 Then
                                         ' The list runs from row 1 to the list's row count. An
@@ -574,13 +574,13 @@ Public Class DataImportUtility
                         Next
                         For i = 0 To Count - 1
                             Dim MainLastRow As Integer, PreLastRow As Integer = 0
-                            Dim Conrg As String = ""
+                            Dim SheetName As String = ""
                             IntCol = 183
-                            Conrg = DSMain.Tables(i).TableName()
+                            SheetName = DSMain.Tables(i).TableName()
                             ' The unqualified .Cells, .Range and .Columns calls on the Application
                             ' act on the active sheet. Each Select therefore decides which sheet
                             ' is written.
-                            .Worksheets(Conrg).Select()
+                            .Worksheets(SheetName).Select()
                             For col As Integer = 0 To DSMain.Tables(i).Columns.Count() - 1
 
                                 .Cells(1, col + 1).value = DSMain.Tables(i).Columns(col).ColumnName()
@@ -617,7 +617,7 @@ Public Class DataImportUtility
                                 End If
                                 '''' FILL VALIDATION DATA
 
-                                .Worksheets(Conrg).Select()
+                                .Worksheets(SheetName).Select()
                                 Dim Datacolumn = DSMain.Tables(i).Columns.IndexOf(Pre.Columns(1).ColumnName) + 1
                                 If Datacolumn > 0 Then
 
