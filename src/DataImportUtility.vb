@@ -141,7 +141,7 @@ Public Class DataImportUtility
                         End If
                         ' The first row becomes the column names, and Import compares its column
                         ' count with the structure.
-                        DSExcel.Tables.Add(ObjWorkSheet_S.ExportDataTable(ObjWorkSheet_S.UsedRange, Syncfusion.XlsIO.ExcelExportDataTableOptions.ColumnNames Or Syncfusion.XlsIO.ExcelExportDataTableOptions.ColumnNames))
+                        DSExcel.Tables.Add(ObjWorkSheet_S.ExportDataTable(ObjWorkSheet_S.UsedRange, Syncfusion.XlsIO.ExcelExportDataTableOptions.ColumnNames))
                         DSExcel.Tables(i).TableName = DSMain.Tables(i).TableName
                     Else
 
@@ -254,10 +254,9 @@ Public Class DataImportUtility
             ' suffix.
             StrFilePath = ERPSharedPath + "\" + FileName
             If IsFTPDataImport Then
-                Dim IntSuc As Boolean = FTPUpload()
                 ' When the upload fails, StrFilePath stays the local shared path and the import
                 ' still runs.
-                If IntSuc Then
+                If FTPUpload() Then
                     StrFilePath = LinuxDir + FTPDir + "/" + ERPClientId.ToString + "/" + FileName
                 Else
                     MsgBox("FTP upload failed, contact IT.")
@@ -380,12 +379,11 @@ Public Class DataImportUtility
         Try
 
 
-            Dim tsk1 As Task(Of Boolean)
-            tsk1 = Task.Factory.StartNew(Of Boolean)(Function(state)
+            Task.Factory.StartNew(Of Boolean)(Function(state)
 
-                                                         Return CreateStructure(PFormName)
+                                                  Return CreateStructure(PFormName)
 
-                                                     End Function, "", Threading.CancellationToken.None, TaskCreationOptions.None, TaskScheduler.FromCurrentSynchronizationContext())
+                                              End Function, "", Threading.CancellationToken.None, TaskCreationOptions.None, TaskScheduler.FromCurrentSynchronizationContext())
 
             Return True
 
