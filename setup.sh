@@ -33,6 +33,9 @@ fi
 shared=$(setting ERPSharedPath) linux=$(setting LinuxDir) port=$(setting FTPPort)
 mkdir -p "$shared" "$linux"
 chmod 1777 "$(dirname "$shared")" "$shared" "$linux"
+# Mono's file dialogs fall back to the Desktop folder when the folder they were last in is gone, and
+# stop at an error box when that is missing too.
+mkdir -p "$HOME/Desktop"
 if ! (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; then
     (umask 0; setsid /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p "$port" -w -d "$linux" \
         -u "$(setting FTPUserName)" -P "$(setting FTPPwd)" </dev/null >"$linux.log" 2>&1 &)
