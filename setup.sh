@@ -17,6 +17,9 @@ if [ -n "$missing" ]; then
     DEBIAN_FRONTEND=noninteractive apt-get install -y -q $missing
 fi
 
+# A copy of this machine's disk can keep the socket lock of a server that no longer runs, and
+# PostgreSQL won't start while the process id written in it is taken.
+runuser -u postgres -- pg_isready -q || rm -f /var/run/postgresql/.s.PGSQL.*.lock
 pg_ctlcluster $(pg_lsclusters -h | head -n 1 | cut -d ' ' -f 1,2) start 2>/dev/null || true
 until runuser -u postgres -- pg_isready -q; do sleep 1; done
 database=$(connection Database) user=$(connection Username) password=$(connection Password)
